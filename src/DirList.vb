@@ -39,6 +39,7 @@ Public Class DirList : Inherits TreeView
     ''' </summary>
     Sub New()
         MyBase.New()
+        InitializeComponent()
         Me.ShowLines = False
         Me.ShowPlusMinus = False
         Dim i As API.SHFILEINFO = Nothing

@@ -127,7 +127,7 @@ Public Class FileListDesigner : Inherits ControlDesigner
                      "BorderStyle",
                      "Dock",
                      "Enabled",
-                     "filter",
+                     "Filter",
                      "Font",
                      "ForeColor",
                      "Location",
