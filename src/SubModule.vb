@@ -161,7 +161,7 @@ ErrorHandle:
             SSS = 0 'Saturation = 0...
             HHH = UNDEFINED 'And hue is undefined...
         Else 'Else there is a color...
-            If (H <= HSLMAX / 2) Then 'Get saturation (S) value...
+            If (LLL <= HSLMAX / 2) Then 'Get saturation (S) value...
                 SSS = ((Delta * HSLMAX) + 0.5) / MaxPlusMin
             Else
                 SSS = ((Delta * HSLMAX) + 0.5) / (2 * RGBMAX - MaxPlusMin)
@@ -186,6 +186,9 @@ ErrorHandle:
             End If
         End If
         'Return the resulting HSL color
+        LHSLCol.Hue = HHH
+        LHSLCol.Sat = SSS
+        LHSLCol.Lum = LLL
         RGBtoHSL = LHSLCol
     End Function
     Private Function IMax(ByRef a As Short, ByRef b As Short) As Short
