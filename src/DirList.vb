@@ -62,14 +62,23 @@ Public Class DirList : Inherits TreeView
     End Sub
 
     ''' <summary>
-    ''' The control must sit on a Form, or f is Nothing and reading f.Handle throws. The handler
-    ''' subclasses the parent form to catch drive messages from DriveList.
+    ''' In a container that is not yet on a Form, f is Nothing, and OnCreateControl comes back here
+    ''' once the form shows. The handler subclasses the parent form to catch drive messages from
+    ''' DriveList.
     ''' </summary>
     Protected Overrides Sub InitLayout()
         Dim f As Form = Me.FindForm()
-        _parentFormHandle = f.Handle
-        MsgHandler = New DriveMsgHandler(ParentFormHandle)
+        If f IsNot Nothing Then
+            If MsgHandler IsNot Nothing Then MsgHandler.ReleaseHandle()
+            _parentFormHandle = f.Handle
+            MsgHandler = New DriveMsgHandler(ParentFormHandle)
+        End If
         MyBase.InitLayout()
+    End Sub
+
+    Protected Overrides Sub OnCreateControl()
+        If ParentFormHandle = Nothing Then InitLayout()
+        MyBase.OnCreateControl()
     End Sub
 
     ''' <summary>
@@ -138,16 +147,18 @@ Public Class DirList : Inherits TreeView
     End Sub
 
     ''' <summary>
-    ''' Expanding a node fires OnBeforeExpand, which replaces the placeholder with real children
-    ''' before the recursion looks at them. The deepest node whose path is a prefix of the target
-    ''' ends up selected.
+    ''' OnBeforeExpand replaces the placeholder with real children before the recursion looks at
+    ''' them. The deepest node whose path is the target or a folder above it ends up selected.
     ''' </summary>
     Private Sub ExpandAndShowNode(ByVal startNodes As TreeNodeCollection, ByVal path As String)
         For Each node As TreeNode In startNodes
 
             ' Compare non-realistical? If we are looking for the "mouse.png" in "c:\icons\other",
             ' we know that node c:\icons\other\bugs is bad.
-            If path.StartsWith(node.Name) Then
+            If (path & IO.Path.DirectorySeparatorChar).StartsWith(node.Name & IO.Path.DirectorySeparatorChar) Then
+                ' Before the handle exists, as when the constructor calls this, Expand fires no
+                ' OnBeforeExpand, so it is called here.
+                If Not IsHandleCreated AndAlso node.GetNodeCount(False) > 0 Then OnBeforeExpand(New TreeViewCancelEventArgs(node, False, TreeViewAction.Expand))
                 node.Expand()
                 node.EnsureVisible()
                 SelectedNode = node

@@ -57,10 +57,19 @@ Public Class DriveList : Inherits ComboBox
 
     End Sub
 
+    ''' <summary>
+    ''' In a container that is not yet on a Form, f is Nothing, and OnCreateControl comes back here
+    ''' once the form shows.
+    ''' </summary>
     Protected Overrides Sub InitLayout()
         Dim f As Form = Me.FindForm()
-        _parentFormHandle = f.Handle
+        If f IsNot Nothing Then _parentFormHandle = f.Handle
         MyBase.InitLayout()
+    End Sub
+
+    Protected Overrides Sub OnCreateControl()
+        If ParentFormHandle = Nothing Then InitLayout()
+        MyBase.OnCreateControl()
     End Sub
 
     Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)
@@ -74,7 +83,10 @@ Public Class DriveList : Inherits ComboBox
     End Sub
 
     Protected Overrides Sub OnSelectedIndexChanged(e As System.EventArgs)
-        If SelectedIndex = -1 Then Exit Sub
+        If SelectedIndex = -1 Then
+            MyBase.OnSelectedIndexChanged(e)
+            Exit Sub
+        End If
 
         ' This takes "C:" from a name like "Local Disk (C:)". If the name has no "(X:)" part, drv
         ' is empty and only "\" is sent.

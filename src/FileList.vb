@@ -52,13 +52,25 @@ Public Class FileList : Inherits ListBox
 
     End Sub
 
+    ''' <summary>
+    ''' In a container that is not yet on a Form, f is Nothing, and OnCreateControl comes back here
+    ''' once the form shows.
+    ''' </summary>
     Protected Overrides Sub InitLayout()
         Dim f As Form = Me.FindForm()
-        _parentFormHandle = f.Handle
-        MsgHandler = New DirMsgHandler(ParentFormHandle)
+        If f IsNot Nothing Then
+            If MsgHandler IsNot Nothing Then MsgHandler.ReleaseHandle()
+            _parentFormHandle = f.Handle
+            MsgHandler = New DirMsgHandler(ParentFormHandle)
+        End If
         ' Keeps only distinct names that exist as files in SelectedPath.
         RemoveDuds()
         MyBase.InitLayout()
+    End Sub
+
+    Protected Overrides Sub OnCreateControl()
+        If ParentFormHandle = Nothing Then InitLayout()
+        MyBase.OnCreateControl()
     End Sub
 
     Private Sub RemoveDuds()
@@ -99,9 +111,7 @@ Public Class FileList : Inherits ListBox
     ''' It keeps its last value when the selection is cleared.
     ''' </summary>
     Protected Overrides Sub OnSelectedIndexChanged(e As System.EventArgs)
-        If SelectedIndex = -1 Then Exit Sub
-
-        _selectedFile = SelectedItem.ToString
+        If SelectedIndex <> -1 Then _selectedFile = SelectedItem.ToString
 
         MyBase.OnSelectedIndexChanged(e)
 

@@ -87,6 +87,19 @@ Public Class FileControlsTests
         Assert.Equal("b.jpg", files.SelectedFile)
     End Sub
 
+    <Fact>
+    Public Sub ControlsPutInAContainerBeforeItIsOnTheFormTalkOnceTheFormShows()
+        Using boxed As New Form
+            Dim panel As New Panel, boxedDirs As New DirList, boxedFiles As New FileList With {.Filter = "*.png"}
+            panel.Controls.AddRange({New DriveList, boxedDirs, boxedFiles})
+            boxed.Controls.Add(panel)
+            boxed.Show()
+            Application.DoEvents()
+            boxedDirs.SelectedNode = boxedDirs.Nodes.Find(Path.Combine(folder, "maps"), True).Single
+            Assert.Equal({"m.png"}, boxedFiles.Items.Cast(Of String))
+        End Using
+    End Sub
+
 End Class
 
 ''' <summary>
