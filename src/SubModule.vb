@@ -131,7 +131,6 @@ ErrorHandle:
         '----- RGBカラーからHSLカラーへ変換 -----
         Dim LHSLCol As HSLCol
         Dim R As Short, G As Short, B As Short ' immutable RGB values
-        Dim H As Short, S As Short, L As Short ' immutable HSL values
 
         Dim rDelta As Double ' intermediate value: % of spread from max
         Dim gDelta As Double ' intermediate value: % of spread from max
@@ -142,11 +141,9 @@ ErrorHandle:
         G = RgbGreen(RGBCol)
         B = RgbBlue(RGBCol)
 
-        Dim MaxValue As Short = IMax(R, G) ' find MAX(R, G)
         'Find the brightest color: If(HasName RGB = MAX, Then luminosity = 1 or 100% (see HSL for more info)
-        Dim MaxColor As Short = IMax(MaxValue, B) ' find MAX(R, G, B)
-        MaxValue = IMin(R, G) ' find MIN(R, G)
-        Dim MinColor As Short = IMin(MaxValue, B) ' find MIN(R, G, B)
+        Dim MaxColor As Short = IMax(IMax(R, G), B) ' find MAX(R, G, B)
+        Dim MinColor As Short = IMin(IMin(R, G), B) ' find MIN(R, G, B)
 
         Dim Delta As Integer = MaxColor - MinColor
         Dim MaxPlusMin As Integer = MaxColor + MinColor
