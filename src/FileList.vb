@@ -129,7 +129,7 @@ Public Class FileListDesigner : Inherits ControlDesigner
 
         MyBase.PreFilterProperties(properties)
 
-        Dim key = properties.Cast(Of DictionaryEntry).ToList
+        Dim entries = properties.Cast(Of DictionaryEntry).ToList
 
         Dim props = {
                      "Anchor",
@@ -147,11 +147,11 @@ Public Class FileListDesigner : Inherits ControlDesigner
                      "TabStop",
                      "Visible"}
 
-        For i = key.Count - 1 To 0 Step -1
+        For i = entries.Count - 1 To 0 Step -1
 
 
-            If Not props.Any(Function(s) key(i).Key.ToString.Trim = s OrElse key(i).Key.ToString.Trim.StartsWith(s & "_")) Then
-                properties.Remove(key(i).Key.ToString)
+            If Not props.Any(Function(s) entries(i).Key.ToString.Trim = s OrElse entries(i).Key.ToString.Trim.StartsWith(s & "_")) Then
+                properties.Remove(entries(i).Key.ToString)
             End If
 
         Next
