@@ -35,9 +35,9 @@ Public Class DriveList : Inherits ComboBox
     ''' </summary>
     Sub New()
         MyBase.New()
-        Dim clnFiles() As String = Directory.GetLogicalDrives()
-        For i As Integer = 0 To clnFiles.Length - 1
-            Dim s As String = clnFiles(i)
+        Dim drives() As String = Directory.GetLogicalDrives()
+        For i As Integer = 0 To drives.Length - 1
+            Dim s As String = drives(i)
             Dim info As New API.SHFILEINFO
             API.SHGetFileInfo(s, &H80, info, Marshal.SizeOf(info), &H701)
             Dim icnDisk As System.Drawing.Icon = Icon.FromHandle(info.hIcon)
@@ -47,13 +47,13 @@ Public Class DriveList : Inherits ComboBox
         DropDownStyle = ComboBoxStyle.DropDownList
         DrawMode = DrawMode.OwnerDrawVariable
         ItemHeight = iml.ImageSize.Height
-        MaxDropDownItems = clnFiles.Count
+        MaxDropDownItems = drives.Count
 
-        Dim s2() = Items.Cast(Of String).ToArray
+        Dim driveNames() = Items.Cast(Of String).ToArray
 
         ' For a current directory on C:\, the root becomes "C:" and the item ending in "(C:)" is
         ' chosen. If nothing matches, FindIndex gives -1 and no drive is selected.
-        SelectedIndex = Array.FindIndex(s2, Function(s) s.EndsWith("(" & Path.GetPathRoot(CurDir).ToUpper.TrimEnd("\") & ")"))
+        SelectedIndex = Array.FindIndex(driveNames, Function(s) s.EndsWith("(" & Path.GetPathRoot(CurDir).ToUpper.TrimEnd("\") & ")"))
 
     End Sub
 
