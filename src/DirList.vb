@@ -42,16 +42,15 @@ Public Class DirList : Inherits TreeView
         InitializeComponent()
         Me.ShowLines = False
         Me.ShowPlusMinus = False
-        Dim i As API.SHFILEINFO = Nothing
+        Dim info As New API.SHFILEINFO()
         Dim iclFolderClosed As System.Drawing.Icon
-        i = New API.SHFILEINFO()
-        API.SHGetFileInfo(Environment.GetEnvironmentVariable("WINDIR"), &H80, i, Marshal.SizeOf(i), &H101)
-        iclFolderClosed = Icon.FromHandle(i.hIcon)
+        API.SHGetFileInfo(Environment.GetEnvironmentVariable("WINDIR"), &H80, info, Marshal.SizeOf(info), &H101)
+        iclFolderClosed = Icon.FromHandle(info.hIcon)
         iml.Images.Add("closed folder", iclFolderClosed)
         Dim iclFolderOpen As System.Drawing.Icon
-        i = New API.SHFILEINFO()
-        API.SHGetFileInfo(Environment.GetEnvironmentVariable("WINDIR"), &H80, i, Marshal.SizeOf(i), &H103)
-        iclFolderOpen = Icon.FromHandle(i.hIcon)
+        info = New API.SHFILEINFO()
+        API.SHGetFileInfo(Environment.GetEnvironmentVariable("WINDIR"), &H80, info, Marshal.SizeOf(info), &H103)
+        iclFolderOpen = Icon.FromHandle(info.hIcon)
         iml.Images.Add("open folder", iclFolderOpen)
         ImageList = iml
         ' SelectedPath must be set before Fill, because Fill with no node lists the root of
@@ -87,12 +86,11 @@ Public Class DirList : Inherits TreeView
     ''' can't be read are skipped, and if the whole listing fails the level stays empty.
     ''' </summary>
     Private Sub Fill(Optional ByVal dirNode As TreeNode = Nothing)
-        Dim tmpdinf As DirectoryInfo = Nothing
         Dim dinf As New DirectoryInfo(If(dirNode Is Nothing,
                                          Path.GetPathRoot(SelectedPath),
                                          dirNode.Name))
         Try
-            For Each tmpdinf In dinf.GetDirectories
+            For Each tmpdinf As DirectoryInfo In dinf.GetDirectories
                 Try
                     Dim newNode As TreeNode = (If(dirNode Is Nothing, Nodes, dirNode.Nodes)) _
                                            .Add(tmpdinf.FullName, tmpdinf.Name, 0, 1)
@@ -131,10 +129,8 @@ Public Class DirList : Inherits TreeView
     Protected Overrides Sub OnAfterSelect(e As System.Windows.Forms.TreeViewEventArgs)
         _selectedPath = e.Node.Name
 
-        Dim filecount As Integer
-
         Try
-            filecount = Directory.GetFiles(SelectedPath).Count
+            Directory.GetFiles(SelectedPath)
 
             If ParentFormHandle <> Nothing Then API.SendMessage(ParentFormHandle, &H1002, 0, SelectedPath)
 
@@ -184,10 +180,8 @@ Public Class DirList : Inherits TreeView
         _selectedPath = Marshal.PtrToStringAnsi(drive)
         Me.Nodes.Clear()
 
-        Dim filecount As Integer
-
         Try
-            filecount = Directory.GetFiles(SelectedPath).Count
+            Directory.GetFiles(SelectedPath)
 
             If ParentFormHandle <> Nothing Then API.SendMessage(ParentFormHandle, &H1002, 0, SelectedPath)
 
